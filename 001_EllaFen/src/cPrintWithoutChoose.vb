@@ -160,6 +160,14 @@ Partial Public Class cPrintWithoutChoose
             Throw New Exception(ex.Message)
         End Try
     End Sub
+    Private Sub PrintPage(ByVal sender As Object, ByVal ev As PrintPageEventArgs)
+        pageImage = New Imaging.Metafile(m_streams(m_currentPageIndex))
+        adjustedRect = New Rectangle(ev.PageBounds.Left - CInt(ev.PageSettings.HardMarginX), ev.PageBounds.Top - CInt(ev.PageSettings.HardMarginY), ev.PageBounds.Width, ev.PageBounds.Height)
+        ev.Graphics.DrawImage(pageImage, adjustedRect)
+        m_currentPageIndex += 1
+        ev.HasMorePages = (m_currentPageIndex < m_streams.Count)
+    End Sub
+
     Private Sub Print()
         If m_streams Is Nothing OrElse m_streams.Count = 0 Then
             Throw New Exception("Error: no stream to print.")

@@ -22,14 +22,14 @@ Public Class frmMainNoChoose
 
 
     Private Sub BackgroundWorker1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        Dim ReportPath As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\PELDELIN Express\PTIPBAv2\Reports\"
+        Dim ReportPath As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\SelriNix\PTIPBAv2\Reports\"
         Dim PrinterName As String
         Dim ReportName As String
         Dim MarginFactor As Double
         Dim PrintData As String
         Dim jsonResponseObj As JSON_result
         Dim regKey As Microsoft.Win32.RegistryKey
-        Dim RegSetting As String = "SOFTWARE\\PELDELIN Express\\PTIPBAv2"
+        Dim RegSetting As String = "SOFTWARE\\SelriNix\\PTIPBAv2"
         Dim ps As New ProxyServerSettings(RegSetting)
 
         Try
@@ -45,7 +45,7 @@ Public Class frmMainNoChoose
             Dim webaddr As String = cmdLineArgs(1)
 
 
-            webaddr = webaddr.Replace("ptiprintnochoose", "https")
+            webaddr = webaddr.Replace("norlevionochoose", "https")
             Console.WriteLine(webaddr)
 
             Dim Client As New WebClient
