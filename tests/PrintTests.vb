@@ -12,7 +12,9 @@ Public Class PrintTests
         SaveAllFourChoices()
         Dim pages = PrintedPages(Sub()
                                      Using program = StartProgram("EllaFen.exe", "norlevionochoose://portal.example/print/consignment.json")
-                                         Assert.True(program.WaitForExit(60000), "EllaFen's window did not close by itself")
+                                         Dim closed = program.WaitForExit(60000)
+                                         If Not closed Then program.Kill()
+                                         Assert.True(closed, "EllaFen's window did not close by itself")
                                      End Using
                                  End Sub)
         Assert.Equal(3, pages)

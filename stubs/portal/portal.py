@@ -8,7 +8,7 @@ that it makes at first start (openssl) and that Mono is told to trust (cert-sync
   /help/connectivity-test      an answer made from the request itself
   /help/test-printers          a page listing the print links
 """
-import http.server, io, os, ssl, subprocess, zipfile
+import http.server, io, os, ssl, subprocess, time, zipfile
 
 HERE = os.path.dirname(os.path.abspath(__file__))
 CERTS = os.path.join(HERE, 'certs')
@@ -16,12 +16,13 @@ PROXY_ADDRESS = '127.0.0.2'  # tinyproxy (stubs/tinyproxy.conf) connects from th
 
 
 def make_certificates():
-    """A CA, and a server certificate for portal.example and localhost that it signs."""
+    """A CA, and a server certificate for portal.example and localhost that it signs. The CA's name is
+    new each time, so that cert-sync adds it beside any earlier one."""
     if os.path.exists(os.path.join(CERTS, 'server.pem')):
         return
     os.makedirs(CERTS, exist_ok=True)
     run = lambda *args: subprocess.run(['openssl', *args], cwd=CERTS, check=True, capture_output=True)
-    run('req', '-x509', '-newkey', 'rsa:2048', '-nodes', '-days', '3650', '-subj', '/CN=Portal stand-in CA',
+    run('req', '-x509', '-newkey', 'rsa:2048', '-nodes', '-days', '3650', '-subj', f'/CN=Portal stand-in CA {time.time_ns()}',
         '-keyout', 'ca.key', '-out', 'ca.pem')
     run('req', '-newkey', 'rsa:2048', '-nodes', '-subj', '/CN=portal.example', '-keyout', 'server.key', '-out', 'server.csr')
     with open(os.path.join(CERTS, 'san.ext'), 'w') as f:
