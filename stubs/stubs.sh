@@ -8,7 +8,7 @@ mkdir -p $RUN
 case "$1" in
 start)
     grep -q ' portal.example$' /etc/hosts || echo '127.0.0.1 portal.example' >> /etc/hosts
-    if [ ! -e /tmp/.X11-unix/X99 ]; then
+    if ! DISPLAY=:99 xdpyinfo >/dev/null 2>&1; then
         Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 & echo $! > $RUN/xvfb.pid
         sleep 1
     fi
@@ -26,6 +26,10 @@ start)
 stop)
     for f in $RUN/*.pid; do [ -e "$f" ] && kill $(cat "$f") 2>/dev/null; rm -f "$f"; done
     [ -e $RUN/cupsd.started ] && pkill -x cupsd; rm -f $RUN/cupsd.started
+    for i in $(seq 50); do
+        pgrep -x Xvfb || pgrep -x openbox || pgrep -x cupsd || pgrep -x tinyproxy || pgrep -f portal/portal.py || break
+        sleep 0.2
+    done >/dev/null
     echo "stand-ins stopped"
     ;;
 *) echo "usage: $0 start|stop"; exit 2 ;;

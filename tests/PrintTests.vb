@@ -49,6 +49,18 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub DebugBuild_AReportDefinitionBesideTheTemplateReplacesIt()
+        Dim report = Path.Combine(Path.GetTempPath(), "labels_edit")
+        File.WriteAllText(report & ".rdlc", "template")
+        DebugCopyReports.DebugCopyRdl2RdlcReports(report)
+        Assert.Equal("template", File.ReadAllText(report & ".rdlc"))
+        File.WriteAllText(report & ".rdl", "edited")
+        DebugCopyReports.DebugCopyRdl2RdlcReports(report)
+        Assert.Equal("edited", File.ReadAllText(report & ".rdlc"))
+        File.Delete(report & ".rdl")
+    End Sub
+
+    <Fact>
     Public Sub Manifest_PrintsTwoCopiesOfEachPage()
         InstallTemplates()
         Dim data = JsonConvert.DeserializeObject(Of JSON_result)(PrintData("manifest"))

@@ -19,7 +19,7 @@ def make_certificates():
     """A CA, and a server certificate for portal.example and localhost that it signs. The CA's name is
     new each time, so that cert-sync adds it beside any earlier one."""
     if os.path.exists(os.path.join(CERTS, 'server.pem')):
-        return
+        return trust()
     os.makedirs(CERTS, exist_ok=True)
     run = lambda *args: subprocess.run(['openssl', *args], cwd=CERTS, check=True, capture_output=True)
     run('req', '-x509', '-newkey', 'rsa:2048', '-nodes', '-days', '3650', '-subj', f'/CN=Portal stand-in CA {time.time_ns()}',
@@ -29,6 +29,11 @@ def make_certificates():
         f.write('subjectAltName=DNS:portal.example,DNS:localhost,IP:127.0.0.1\n')
     run('x509', '-req', '-in', 'server.csr', '-CA', 'ca.pem', '-CAkey', 'ca.key', '-CAcreateserial', '-days', '3650',
         '-extfile', 'san.ext', '-out', 'server.pem')
+    trust()
+
+
+def trust():
+    """Mono's user store is made to hold this CA (cert-sync puts in it what the file holds)."""
     subprocess.run(['cert-sync', '--user', os.path.join(CERTS, 'ca.pem')], check=True, capture_output=True)
 
 
