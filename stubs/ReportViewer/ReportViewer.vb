@@ -25,11 +25,11 @@ Public Class ReportViewer
         pages.Clear()
         pagePanel.Controls.Clear()
         LocalReport.Render("Image", "<DeviceInfo><OutputFormat>EMF</OutputFormat></DeviceInfo>", AddressOf NewPage, Nothing)
+        Dim paper = LocalReport.GetDefaultPageSettings().PaperSize
         Dim top = 10
         For Each page In pages
             page.Position = 0
             Using emf As New Imaging.Metafile(page)
-                Dim paper = LocalReport.GetDefaultPageSettings().PaperSize
                 Dim image As New Bitmap(paper.Width * 96 \ 100, paper.Height * 96 \ 100)
                 Using g = Graphics.FromImage(image)
                     g.Clear(Color.White)
