@@ -84,10 +84,10 @@ Public Class PellaVelTests
             For Each scheme In schemes
                 Assert.Equal(scheme & ":// : Registered", Find(Of Label)(form, "lbl_" & scheme & "_status").Text)
             Next
-            Assert.Equal({"NorsaLor.exe", "EllaFen.exe", "PellaVel.exe"}.Select(Function(exe) Path.Combine(beside, exe) & " %1"),
+            Assert.Equal({"NorsaLor.exe", "EllaFen.exe", "PellaVel.exe"}.Select(Function(exe) """" & Path.Combine(beside, exe) & """ ""%1"""),
                          schemes.Select(Function(scheme) CStr(Registry.ClassesRoot.OpenSubKey(scheme & "\shell\open\command").GetValue(""))))
 
-            Registry.ClassesRoot.CreateSubKey("norlevionochoose\shell\open\command").SetValue("", "/elsewhere/EllaFen.exe %1")
+            Registry.ClassesRoot.CreateSubKey("norlevionochoose\shell\open\command").SetValue("", """/elsewhere/EllaFen.exe"" ""%1""")
             Find(Of Button)(form, "btnCheckURISchemaStatus").PerformClick()
             Assert.Equal("norlevionochoose:// : NOT REGISTERED", Find(Of Label)(form, "lbl_norlevionochoose_status").Text)
             Assert.Equal("norleviochoose:// : Registered", Find(Of Label)(form, "lbl_norleviochoose_status").Text)

@@ -42,18 +42,19 @@ Module URIRegistryFunctions
                 ' ",0" selects the first icon resource in the executable.
                 Registry.ClassesRoot.CreateSubKey("norleviochoose").CreateSubKey("Defaulticon").SetValue("", norleviochoose_command() & ",0")
                 ' CreateSubKey opens an existing key, so re-registering overwrites the old command
-                ' with the current path. "%1" receives the full link.
-                Registry.ClassesRoot.CreateSubKey("norleviochoose").CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command").SetValue("", norleviochoose_command() & " %1")
+                ' with the current path. "%1" receives the full link; the quotes keep a path or link
+                ' with spaces as one argument each.
+                Registry.ClassesRoot.CreateSubKey("norleviochoose").CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command").SetValue("", """" & norleviochoose_command() & """ ""%1""")
 
                 Registry.ClassesRoot.CreateSubKey("norlevionochoose").SetValue("", "URL: norlevionochoose")
                 Registry.ClassesRoot.CreateSubKey("norlevionochoose").SetValue("URL Protocol", "")
                 Registry.ClassesRoot.CreateSubKey("norlevionochoose").CreateSubKey("Defaulticon").SetValue("", norlevionochoose_command() & ",0")
-                Registry.ClassesRoot.CreateSubKey("norlevionochoose").CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command").SetValue("", norlevionochoose_command() & " %1")
+                Registry.ClassesRoot.CreateSubKey("norlevionochoose").CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command").SetValue("", """" & norlevionochoose_command() & """ ""%1""")
 
                 Registry.ClassesRoot.CreateSubKey("norleviosetup").SetValue("", "URL: norleviosetup")
                 Registry.ClassesRoot.CreateSubKey("norleviosetup").SetValue("URL Protocol", "")
                 Registry.ClassesRoot.CreateSubKey("norleviosetup").CreateSubKey("Defaulticon").SetValue("", norleviosetup_command() & ",0")
-                Registry.ClassesRoot.CreateSubKey("norleviosetup").CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command").SetValue("", norleviosetup_command() & " %1")
+                Registry.ClassesRoot.CreateSubKey("norleviosetup").CreateSubKey("shell").CreateSubKey("open").CreateSubKey("command").SetValue("", """" & norleviosetup_command() & """ ""%1""")
             Catch ex As Exception
                 MsgBox("Error registering URI Scheme: " & ex.Message)
             End Try
@@ -79,7 +80,7 @@ Module URIRegistryFunctions
                 If Not cmd Is Nothing Then
                     ' Only the exact path of the current executable counts as registered. After
                     ' the program is moved, this returns False and a re-register is needed.
-                    If norleviochoose_command() = cmd.ToString.Replace(" %1", "") Then
+                    If """" & norleviochoose_command() & """" = cmd.ToString.Replace(" ""%1""", "") Then
                         Return True
                     Else
                         'the value in registry did not match the currently running application location. Re-register the schema.
@@ -94,6 +95,8 @@ Module URIRegistryFunctions
             ' treated as not registered.
             MsgBox("Error checking URI Scheme: " & ex.Message)
             Return False
+        Finally
+            If regKey IsNot Nothing Then regKey.Close()
         End Try
     End Function
 
@@ -106,7 +109,7 @@ Module URIRegistryFunctions
             Else
                 Dim cmd = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("norlevionochoose").OpenSubKey("Shell").OpenSubKey("Open").OpenSubKey("Command").GetValue("")
                 If Not cmd Is Nothing Then
-                    If norlevionochoose_command() = cmd.ToString.Replace(" %1", "") Then
+                    If """" & norlevionochoose_command() & """" = cmd.ToString.Replace(" ""%1""", "") Then
                         Return True
                     Else
                         'the value in registry did not match the currently running application location. Re-register the schema.
@@ -119,6 +122,8 @@ Module URIRegistryFunctions
         Catch ex As Exception
             MsgBox("Error checking URI Scheme: " & ex.Message)
             Return False
+        Finally
+            If regKey IsNot Nothing Then regKey.Close()
         End Try
     End Function
 
@@ -131,7 +136,7 @@ Module URIRegistryFunctions
             Else
                 Dim cmd = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("norleviosetup").OpenSubKey("Shell").OpenSubKey("Open").OpenSubKey("Command").GetValue("")
                 If Not cmd Is Nothing Then
-                    If norleviosetup_command() = cmd.ToString.Replace(" %1", "") Then
+                    If """" & norleviosetup_command() & """" = cmd.ToString.Replace(" ""%1""", "") Then
                         Return True
                     Else
                         'the value in registry did not match the currently running application location. Re-register the schema.
@@ -144,6 +149,8 @@ Module URIRegistryFunctions
         Catch ex As Exception
             MsgBox("Error checking URI Scheme: " & ex.Message)
             Return False
+        Finally
+            If regKey IsNot Nothing Then regKey.Close()
         End Try
     End Function
 

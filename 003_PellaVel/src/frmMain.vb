@@ -172,13 +172,13 @@ Public Class frmMain
                 System.IO.Directory.CreateDirectory(TempDir)
             End If
 
-            Dim wcDownload As New System.Net.WebClient
-            wcDownload.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")")
-            If ProxyServerSettings.ProxyRequired Then
-                wcDownload.Proxy = ProxyServerSettings.wp
-            End If
-            Call wcDownload.DownloadFile("https://portal.example/Reports.zip", TempDir & "reports.zip")
-            wcDownload.Dispose()
+            Using wcDownload As New System.Net.WebClient
+                wcDownload.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")")
+                If ProxyServerSettings.ProxyRequired Then
+                    wcDownload.Proxy = ProxyServerSettings.wp
+                End If
+                Call wcDownload.DownloadFile("https://portal.example/Reports.zip", TempDir & "reports.zip")
+            End Using
 
             Using zip As ZipFile = ZipFile.Read(TempDir & "reports.zip")
                 ' Files with the same name are replaced and templates absent from the archive are
@@ -215,6 +215,7 @@ Public Class frmMain
     ''' </summary>
     Sub LoadSettings()
         Try
+            If PTIPBAv2RegKey IsNot Nothing Then PTIPBAv2RegKey.Close()
             PTIPBAv2RegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(PTIPBAv2Root, True)
             If PTIPBAv2RegKey Is Nothing Then
                 MsgBox("No saved settings found. This is probably the first time you've run this software as this user?")
@@ -238,6 +239,7 @@ Public Class frmMain
     ''' </summary>
     Sub SaveSettings()
         Try
+            If PTIPBAv2RegKey IsNot Nothing Then PTIPBAv2RegKey.Close()
             PTIPBAv2RegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(PTIPBAv2Root, True)
             If PTIPBAv2RegKey Is Nothing Then
                 PTIPBAv2RegKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(PTIPBAv2Root)
@@ -329,7 +331,6 @@ Public Class frmMain
                                              txtProxyDomain.Text)
         Try
             If (ProxyServerSettings.SaveProxySettingsToRegistry()) Then
-                btnSaveConfiguration.Enabled = False
                 MsgBox("Proxy Configuration Save")
                 btnProxySave.Enabled = False
             Else
@@ -345,18 +346,19 @@ Public Class frmMain
         Dim ConnectivityTestURL As String = "https://portal.example/help/connectivity-test"
         Dim ProxyPort As Integer = Int(nupProxyPort.Value)
         Try
-            Dim wc As New System.Net.WebClient()
-            wc.Headers.Add("VersionInfo", Application.ExecutablePath + " (" + RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() + ")")
+            Dim result As String
+            Using wc As New System.Net.WebClient()
+                wc.Headers.Add("VersionInfo", Application.ExecutablePath + " (" + RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() + ")")
 
-            ' The form's values are pushed into ProxyServerSettings without saving. A later
-            ' DownloadReports in this session uses the tested values even if Save is never
-            ' pressed.
-            ProxyServerSettings.SetProxySettings(cbProxyServerRequired.Checked, txtProxyUsername.Text, txtProxyPassword.Text, txtProxyServer.Text, System.Convert.ToInt32(nupProxyPort.Value), txtProxyDomain.Text)
-            If (ProxyServerSettings.ProxyRequired) Then
-                wc.Proxy = ProxyServerSettings.wp()
-            End If
-            Dim result As String = wc.DownloadString(ConnectivityTestURL)
-            wc.Dispose()
+                ' The form's values are pushed into ProxyServerSettings without saving. A later
+                ' DownloadReports in this session uses the tested values even if Save is never
+                ' pressed.
+                ProxyServerSettings.SetProxySettings(cbProxyServerRequired.Checked, txtProxyUsername.Text, txtProxyPassword.Text, txtProxyServer.Text, System.Convert.ToInt32(nupProxyPort.Value), txtProxyDomain.Text)
+                If (ProxyServerSettings.ProxyRequired) Then
+                    wc.Proxy = ProxyServerSettings.wp()
+                End If
+                result = wc.DownloadString(ConnectivityTestURL)
+            End Using
             If (cbProxyServerRequired.Checked) Then
                 MsgBox("Connectivity test performed using proxy setting ..." & vbCrLf & result)
             Else
