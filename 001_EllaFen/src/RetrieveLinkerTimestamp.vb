@@ -22,7 +22,7 @@ Public Module RetrieveLinkerTimestamp
         Dim SecondsSince1970 As Integer = BitConverter.ToInt32(b, i + c_LinkerTimestampOffset)
         Dim dt As New DateTime(1970, 1, 1, 0, 0, 0)
         dt = dt.AddSeconds(SecondsSince1970)
-        dt = dt.AddHours(TimeZone.CurrentTimeZone.GetUtcOffset(dt).Hours)
+        dt = dt.Add(TimeZone.CurrentTimeZone.GetUtcOffset(dt))
         Return dt
     End Function
 

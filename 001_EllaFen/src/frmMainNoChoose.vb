@@ -48,14 +48,14 @@ Public Class frmMainNoChoose
             webaddr = webaddr.Replace("norlevionochoose", "https")
             Console.WriteLine(webaddr)
 
-            Dim Client As New WebClient
-            Client.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")")
-            If ps.ProxyRequired Then
-                Client.Proxy = ps.wp()
-            End If
+            Using Client As New WebClient
+                Client.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")")
+                If ps.ProxyRequired Then
+                    Client.Proxy = ps.wp()
+                End If
 
-            PrintData = Client.DownloadString(webaddr)
-            Client.Dispose()
+                PrintData = Client.DownloadString(webaddr)
+            End Using
             Console.WriteLine(PrintData)
             jsonResponseObj = JsonConvert.DeserializeObject(Of JSON_result)(PrintData)
             Console.WriteLine("LabelType=" + jsonResponseObj.labeltype)
@@ -92,6 +92,8 @@ Public Class frmMainNoChoose
 
         Catch ex As Exception
             MsgBox("An error occured: " + ex.Message)
+        Finally
+            If regKey IsNot Nothing Then regKey.Close()
         End Try
     End Sub
 
