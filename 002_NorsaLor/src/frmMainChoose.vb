@@ -67,15 +67,16 @@ Public Class frmMainChoose
             Dim JsonEndoint As String = args(1).Replace("norleviochoose", "https")
             Console.WriteLine(JsonEndoint)
 
-            Dim json_request As Net.WebClient = New Net.WebClient()
-            json_request.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")")
-            If ProxyServer.ProxyRequired Then
-                json_request.Proxy = ProxyServer.wp()
-            End If
+            Dim json_response As String
+            Using json_request As Net.WebClient = New Net.WebClient()
+                json_request.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")")
+                If ProxyServer.ProxyRequired Then
+                    json_request.Proxy = ProxyServer.wp()
+                End If
 
 
-            Dim json_response As String = json_request.DownloadString(JsonEndoint)
-            json_request.Dispose()
+                json_response = json_request.DownloadString(JsonEndoint)
+            End Using
             Console.WriteLine(json_response)
 
             Dim JsonResults As JSON_result = JsonConvert.DeserializeObject(Of JSON_result)(json_response)
@@ -126,6 +127,7 @@ Public Class frmMainChoose
             Else
                 Throw New Exception("Error : Unknown lable type " & JsonResults.labeltype)
             End If
+            rk.Close()
 
             Console.WriteLine("PrinterName=" & PrinterName)
             Console.WriteLine("ReportName=" & ReportName)
