@@ -5,7 +5,7 @@ Public Module RetrieveLinkerTimestamp
     Private Const c_PeHeaderOffset As Integer = 60
     Private Const c_LinkerTimestampOffset As Integer = 8
 
-    Private Function RetrieveLinkerTimestamp2(ByVal filePath As String) As DateTime
+    Private Function RetrieveLinkerTimestamp(ByVal filePath As String) As DateTime
         Dim b As Byte() = New Byte(2047) {}
         Dim s As Stream = Nothing
 
@@ -26,8 +26,8 @@ Public Module RetrieveLinkerTimestamp
         Return dt
     End Function
 
-    Public Function RetrieveLinkerTimestamp2() As DateTime
+    Public Function RetrieveLinkerTimestamp() As DateTime
         Dim filePath = System.Reflection.Assembly.GetCallingAssembly().Location
-        Return RetrieveLinkerTimestamp2(filePath)
+        Return RetrieveLinkerTimestamp(filePath)
     End Function
 End Module

@@ -6,7 +6,7 @@ Public Class frmMainNoChoose
     Protected ImageList1Idx As Integer = 0
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Me.Text = "PELDELIN Print By Association - v2.1 (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")"
+        Me.Text = "PELDELIN Print By Association - v2.1 (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() & ")"
         BackgroundWorker1.RunWorkerAsync()
     End Sub
 
@@ -49,7 +49,7 @@ Public Class frmMainNoChoose
             Console.WriteLine(webaddr)
 
             Using Client As New WebClient
-                Client.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")")
+                Client.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() & ")")
                 If ps.ProxyRequired Then
                     Client.Proxy = ps.wp()
                 End If

@@ -69,7 +69,7 @@ Public Class frmMainChoose
 
             Dim json_response As String
             Using json_request As Net.WebClient = New Net.WebClient()
-                json_request.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")")
+                json_request.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() & ")")
                 If ProxyServer.ProxyRequired Then
                     json_request.Proxy = ProxyServer.wp()
                 End If
@@ -82,7 +82,7 @@ Public Class frmMainChoose
             Dim JsonResults As JSON_result = JsonConvert.DeserializeObject(Of JSON_result)(json_response)
             Console.WriteLine("LabelType=" & JsonResults.labeltype)
 
-            Me.Text = "NorleVio By Association - v2.1 (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ") - " & JsonResults.labeltype
+            Me.Text = "NorleVio By Association - v2.1 (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() & ") - " & JsonResults.labeltype
 
             Dim rk As RegistryKey = Registry.CurrentUser.OpenSubKey(regKey, True)
 

@@ -82,7 +82,7 @@ Public Class frmMain
     ''' InitReportsCombos lists them. LoadSettings fills the fields the Init methods select from.
     ''' </summary>
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Me.Text = "NorleVio By Association Setup - v2.1 (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")"
+        Me.Text = "NorleVio By Association Setup - v2.1 (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() & ")"
         Label5.Text = "Reminder, this software requires configuring on a per user basis. " & vbCrLf & "This software is currently running as " & Environment.UserDomainName & "\" & Environment.UserName
         CheckReportsAvailable()
         LoadSettings()
@@ -173,7 +173,7 @@ Public Class frmMain
             End If
 
             Using wcDownload As New System.Net.WebClient
-                wcDownload.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() & ")")
+                wcDownload.Headers.Add("VersionInfo", Application.ExecutablePath & " (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() & ")")
                 If ProxyServerSettings.ProxyRequired Then
                     wcDownload.Proxy = ProxyServerSettings.wp
                 End If
@@ -348,7 +348,7 @@ Public Class frmMain
         Try
             Dim result As String
             Using wc As New System.Net.WebClient()
-                wc.Headers.Add("VersionInfo", Application.ExecutablePath + " (" + RetrieveLinkerTimestamp.RetrieveLinkerTimestamp2() + ")")
+                wc.Headers.Add("VersionInfo", Application.ExecutablePath + " (" + RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() + ")")
 
                 ' The form's values are pushed into ProxyServerSettings without saving. A later
                 ' DownloadReports in this session uses the tested values even if Save is never
