@@ -41,7 +41,7 @@ Public Class PrintTests
     Public Sub Labels_OneRowPerPackage_NumberedAndSharingTheWeight()
         Dim data = JsonConvert.DeserializeObject(Of JSON_result)(PrintData("consignment"))
         Dim printer = FormatterServices.GetUninitializedObject(GetType(cPrintWithoutChoose))
-        Dim expand = GetType(cPrintWithoutChoose).GetMethod("ExpandDatatableForXLables", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim expand = GetType(cPrintWithoutChoose).GetMethod("ExpandDatatableForXLabels", BindingFlags.NonPublic Or BindingFlags.Instance)
         Dim labels = CType(expand.Invoke(printer, {data.consignment.consignments}), DataTable).Rows.Cast(Of DataRow)()
         Assert.Equal({"1 of 3", "2 of 3", "3 of 3"}, labels.Select(Function(row) CStr(row("quantity"))))
         Assert.Equal({10, 10, 10}, labels.Select(Function(row) CInt(row("consignment_total_weight"))))

@@ -17,7 +17,7 @@ Partial Public Class cPrintWithoutChoose
     Private params As New Microsoft.Reporting.WinForms.ReportParameterCollection
 
 
-    Private Function ExpandDatatableForXLables(jsonConsignments As DataTable) As DataTable
+    Private Function ExpandDatatableForXLabels(jsonConsignments As DataTable) As DataTable
         Dim newTable As New DataTable
 
         newTable.Columns.Add("customer_desc", GetType(String))
@@ -89,9 +89,9 @@ Partial Public Class cPrintWithoutChoose
             dataSource = New Microsoft.Reporting.WinForms.ReportDataSource("DataSet1", jsonResponseObj.manifest.consignments)
             noOfCopies = 2
         ElseIf jsonResponseObj.labeltype = "import" Then
-            dataSource = New Microsoft.Reporting.WinForms.ReportDataSource("DataSet1", ExpandDatatableForXLables(jsonResponseObj.import.consignments))
+            dataSource = New Microsoft.Reporting.WinForms.ReportDataSource("DataSet1", ExpandDatatableForXLabels(jsonResponseObj.import.consignments))
         ElseIf jsonResponseObj.labeltype = "consignment" Then
-            dataSource = New Microsoft.Reporting.WinForms.ReportDataSource("DataSet1", ExpandDatatableForXLables(jsonResponseObj.consignment.consignments))
+            dataSource = New Microsoft.Reporting.WinForms.ReportDataSource("DataSet1", ExpandDatatableForXLabels(jsonResponseObj.consignment.consignments))
         Else
             Throw New Exception("Error : Unknown lable type " + jsonResponseObj.labeltype)
         End If

@@ -5,7 +5,7 @@ Public Class frmMainNoChoose
 
     Protected ImageList1Idx As Integer = 0
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmMainNoChoose_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = "PELDELIN Print By Association - v2.1 (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() & ")"
         BackgroundWorker1.RunWorkerAsync()
     End Sub

@@ -9,7 +9,7 @@ Public Class frmMainChoose
     ''' <summary>
     ''' Expand the datatable based on the number of consignments in the quantity field
     ''' </summary>
-    Private Function ExpandDatatableForXLables(ByVal jsonConsignments As DataTable) As DataTable
+    Private Function ExpandDatatableForXLabels(ByVal jsonConsignments As DataTable) As DataTable
         Dim expandedConsignments As New DataTable
 
         expandedConsignments.Columns.Add("customer_desc", GetType(String))
@@ -44,11 +44,11 @@ Public Class frmMainChoose
     Private Sub frmMainChoose_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Dim ReportSaveDirectory As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\SelriNix\PTIPBAv2\Reports\"
 
-        Dim regKey As String = "SOFTWARE\\SelriNix\\PTIPBAv2"
+        Dim RegSetting As String = "SOFTWARE\\SelriNix\\PTIPBAv2"
         Dim NumberOfCopies As Integer = 1
 
 
-        Dim ProxyServer As New ProxyServerSettings(regKey)
+        Dim ProxyServer As New ProxyServerSettings(RegSetting)
 
         Dim params As New Microsoft.Reporting.WinForms.ReportParameterCollection()
 
@@ -64,8 +64,8 @@ Public Class frmMainChoose
 
             Console.WriteLine(args(0))
 
-            Dim JsonEndoint As String = args(1).Replace("norleviochoose", "https")
-            Console.WriteLine(JsonEndoint)
+            Dim JsonEndpoint As String = args(1).Replace("norleviochoose", "https")
+            Console.WriteLine(JsonEndpoint)
 
             Dim json_response As String
             Using json_request As Net.WebClient = New Net.WebClient()
@@ -75,7 +75,7 @@ Public Class frmMainChoose
                 End If
 
 
-                json_response = json_request.DownloadString(JsonEndoint)
+                json_response = json_request.DownloadString(JsonEndpoint)
             End Using
             Console.WriteLine(json_response)
 
@@ -84,7 +84,7 @@ Public Class frmMainChoose
 
             Me.Text = "NorleVio By Association - v2.1 (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() & ") - " & JsonResults.labeltype
 
-            Dim rk As RegistryKey = Registry.CurrentUser.OpenSubKey(regKey, True)
+            Dim rk As RegistryKey = Registry.CurrentUser.OpenSubKey(RegSetting, True)
 
             If rk Is Nothing Then
                 Throw New Exception("No saved settings found. You must setup the NorleVio By Assosication application before trying to print from the website")
@@ -114,13 +114,13 @@ Public Class frmMainChoose
                 NumberOfCopies = 2
             ElseIf JsonResults.labeltype = "import" Then
                 'setup the data source
-                reportDataSource1 = New Microsoft.Reporting.WinForms.ReportDataSource("DataSet1", ExpandDatatableForXLables(JsonResults.import.consignments))
+                reportDataSource1 = New Microsoft.Reporting.WinForms.ReportDataSource("DataSet1", ExpandDatatableForXLabels(JsonResults.import.consignments))
 
                 PrinterName = rk.GetValue("LabelPrinterName")
                 ReportName = ReportSaveDirectory & rk.GetValue("LabelReportName").Replace(".rdlc", "")
             ElseIf JsonResults.labeltype = "consignment" Then
                 'setup the data source
-                reportDataSource1 = New Microsoft.Reporting.WinForms.ReportDataSource("DataSet1", ExpandDatatableForXLables(JsonResults.consignment.consignments))
+                reportDataSource1 = New Microsoft.Reporting.WinForms.ReportDataSource("DataSet1", ExpandDatatableForXLabels(JsonResults.consignment.consignments))
 
                 PrinterName = rk.GetValue("LabelPrinterName")
                 ReportName = ReportSaveDirectory & rk.GetValue("LabelReportName").Replace(".rdlc", "")

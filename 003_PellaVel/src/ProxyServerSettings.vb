@@ -21,7 +21,7 @@ Public Class ProxyServerSettings
     ''' The same entropy bytes must be passed to Protect and Unprotect. Changing them makes every
     ''' stored ProxyPassword impossible to decrypt.
     ''' </summary>
-    Private Shared s_aditionalEntropy As Byte() = System.Text.Encoding.ASCII.GetBytes("ENTROPY_PLACEHOLDER")
+    Private Shared s_additionalEntropy As Byte() = System.Text.Encoding.ASCII.GetBytes("ENTROPY_PLACEHOLDER")
 
 
     ''' <summary>
@@ -51,7 +51,7 @@ Public Class ProxyServerSettings
                         If PTIPBAv2RegKey.GetValue("ProxyPassword", Nothing) <> Nothing Then
                             ' The stored value is Base64 of DPAPI output. It only decrypts for the
                             ' same Windows user that saved it.
-                            ProxyPassword = DencryptString(PTIPBAv2RegKey.GetValue("ProxyPassword"))
+                            ProxyPassword = DecryptString(PTIPBAv2RegKey.GetValue("ProxyPassword"))
                         End If
                         If PTIPBAv2RegKey.GetValue("ProxyServer", Nothing) <> Nothing Then
                             ProxyServer = PTIPBAv2RegKey.GetValue("ProxyServer")
@@ -185,22 +185,22 @@ Public Class ProxyServerSettings
     End Function
 
     Private Function EncryptString(ByVal plaintext As String) As String
-        ' UTF-16 is used here and in DencryptString. Both sides must use the same encoding or the
+        ' UTF-16 is used here and in DecryptString. Both sides must use the same encoding or the
         ' decrypted text is garbled.
         Dim DataToEncrypt As Byte() = System.Text.Encoding.Unicode.GetBytes(plaintext)
         Return Convert.ToBase64String(Protect(DataToEncrypt))
     End Function
 
-    Private Function DencryptString(ByVal encryptedtext As String) As String
-        Dim DataToDencrypt As Byte() = Convert.FromBase64String(encryptedtext)
-        Return System.Text.Encoding.Unicode.GetString(Unprotect(DataToDencrypt))
+    Private Function DecryptString(ByVal encryptedtext As String) As String
+        Dim DataToDecrypt As Byte() = Convert.FromBase64String(encryptedtext)
+        Return System.Text.Encoding.Unicode.GetString(Unprotect(DataToDecrypt))
     End Function
 
     Private Function Protect(ByVal data As Byte()) As Byte()
         Try
             ' Encrypt the data using DataProtectionScope.CurrentUser. The result can 
             ' be decrypted only by the same current user. 
-            Return ProtectedData.Protect(data, s_aditionalEntropy, DataProtectionScope.CurrentUser)
+            Return ProtectedData.Protect(data, s_additionalEntropy, DataProtectionScope.CurrentUser)
         Catch e As CryptographicException
             Console.WriteLine("Data was not encrypted. An error occurred.")
             Console.WriteLine(e.ToString())
@@ -211,7 +211,7 @@ Public Class ProxyServerSettings
     Private Function Unprotect(ByVal data As Byte()) As Byte()
         Try
             '  Decrypt the data using DataProtectionScope.CurrentUser. 
-            Return ProtectedData.Unprotect(data, s_aditionalEntropy, DataProtectionScope.CurrentUser)
+            Return ProtectedData.Unprotect(data, s_additionalEntropy, DataProtectionScope.CurrentUser)
         Catch e As CryptographicException
             Console.WriteLine("Data was not decrypted. An error occurred.")
             Console.WriteLine(e.ToString())

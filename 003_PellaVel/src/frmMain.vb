@@ -81,7 +81,7 @@ Public Class frmMain
     ''' Order matters here. CheckReportsAvailable may download templates, so it runs before
     ''' InitReportsCombos lists them. LoadSettings fills the fields the Init methods select from.
     ''' </summary>
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = "NorleVio By Association Setup - v2.1 (" & RetrieveLinkerTimestamp.RetrieveLinkerTimestamp() & ")"
         Label5.Text = "Reminder, this software requires configuring on a per user basis. " & vbCrLf & "This software is currently running as " & Environment.UserDomainName & "\" & Environment.UserName
         CheckReportsAvailable()
