@@ -238,8 +238,7 @@ Public Class ProxyServerSettings
                 wp.Credentials = New NetworkCredential(ProxyUsername, ProxyPassword, ProxyDomain)
                 'if simplier username and password has been provided
             ElseIf ProxyUsername <> "" And ProxyPassword <> "" And ProxyDomain = "" Then
-                Dim pta As New System.Net.NetworkCredential(ProxyUsername, ProxyPassword)
-                wp.Credentials = pta
+                wp.Credentials = New NetworkCredential(ProxyUsername, ProxyPassword)
             End If
             Return wp
         Catch ex As Exception

@@ -41,10 +41,9 @@ Public Class frmMain
     Private Sub InitPrinterCombos()
         cbPrinterForLabels.Items.Clear()
         cbPrinterForManifest.Items.Clear()
-        Dim pkInstalledPrinters As String
-        For Each pkInstalledPrinters In Drawing.Printing.PrinterSettings.InstalledPrinters
-            cbPrinterForLabels.Items.Add(pkInstalledPrinters)
-            cbPrinterForManifest.Items.Add(pkInstalledPrinters)
+        For Each InstalledPrinter As String In Drawing.Printing.PrinterSettings.InstalledPrinters
+            cbPrinterForLabels.Items.Add(InstalledPrinter)
+            cbPrinterForManifest.Items.Add(InstalledPrinter)
         Next
         cbPrinterForLabels.SelectedItem = PrinterForLabels
         cbPrinterForManifest.SelectedItem = PrinterForManifest
@@ -59,16 +58,14 @@ Public Class frmMain
             If Not System.IO.Directory.Exists(ReportsDir) Then
                 System.IO.Directory.CreateDirectory(ReportsDir)
             End If
-            Dim ReportFilename As String
             ' Entries are stored as bare file names by stripping the folder prefix, e.g.
             ' "...\Reports\labels_a4.rdlc" becomes "labels_a4.rdlc". The registry holds this short
             ' form, so the two must match.
-            For Each ReportFilename In System.IO.Directory.GetFiles(ReportsDir, "labels*.rdlc")
+            For Each ReportFilename As String In System.IO.Directory.GetFiles(ReportsDir, "labels*.rdlc")
                 cbReportForLabels.Items.Add(ReportFilename.Replace(ReportsDir, ""))
             Next
-            Dim ReportFilename2 As String
-            For Each ReportFilename2 In System.IO.Directory.GetFiles(ReportsDir, "manifest*.rdlc")
-                cbReportForManifest.Items.Add(ReportFilename2.Replace(ReportsDir, ""))
+            For Each ReportFilename As String In System.IO.Directory.GetFiles(ReportsDir, "manifest*.rdlc")
+                cbReportForManifest.Items.Add(ReportFilename.Replace(ReportsDir, ""))
             Next
             cbReportForLabels.SelectedItem = ReportForLabels
             cbReportForManifest.SelectedItem = ReportForManifest
@@ -308,14 +305,14 @@ Public Class frmMain
             txtProxyServer.Text = ProxyServerSettings.ProxyServer
             ' The stored port must lie within 1–65535, the control's range. Outside it, setting
             ' Value throws ArgumentOutOfRangeException.
-            nupProxyPort.Value = System.Convert.ToDecimal(ProxyServerSettings.ProxyPort)
+            nupProxyPort.Value = ProxyServerSettings.ProxyPort
         Else
             cbProxyServerRequired.Checked = False
             txtProxyUsername.Text = ""
             txtProxyPassword.Text = ""
             txtProxyDomain.Text = ""
             txtProxyServer.Text = ""
-            nupProxyPort.Value = System.Convert.ToDecimal(3128)
+            nupProxyPort.Value = 3128
         End If
         btnProxySave.Enabled = False
     End Sub
@@ -344,7 +341,6 @@ Public Class frmMain
 
     Private Sub btnProxyTest_Click(sender As Object, e As EventArgs) Handles btnProxyTest.Click
         Dim ConnectivityTestURL As String = "https://portal.example/help/connectivity-test"
-        Dim ProxyPort As Integer = Int(nupProxyPort.Value)
         Try
             Dim result As String
             Using wc As New System.Net.WebClient()
