@@ -137,6 +137,7 @@ Public Class PellaVelTests
         SaveSettings()
         Using boxes As New MessageBoxes, form As New frmMain
             form.Show()
+            Find(Of Button)(form, "btnRefreshInstalledPrintersList").PerformClick()
             EnterProxy(form, True, "proxy.depot", 8080, "carrier", "s3cret", "DEPOT")
             Find(Of Button)(form, "btnProxySave").PerformClick()
             Assert.Equal("Proxy Configuration Save", boxes.Last)

@@ -212,7 +212,6 @@ Public Class frmMain
     ''' </summary>
     Sub LoadSettings()
         Try
-            If PTIPBAv2RegKey IsNot Nothing Then PTIPBAv2RegKey.Close()
             PTIPBAv2RegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(PTIPBAv2Root, True)
             If PTIPBAv2RegKey Is Nothing Then
                 MsgBox("No saved settings found. This is probably the first time you've run this software as this user?")
@@ -236,7 +235,6 @@ Public Class frmMain
     ''' </summary>
     Sub SaveSettings()
         Try
-            If PTIPBAv2RegKey IsNot Nothing Then PTIPBAv2RegKey.Close()
             PTIPBAv2RegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(PTIPBAv2Root, True)
             If PTIPBAv2RegKey Is Nothing Then
                 PTIPBAv2RegKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(PTIPBAv2Root)
